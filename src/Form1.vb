@@ -22,7 +22,7 @@ Public Class Form1
     ''' conecta and every query build their addresses from RutaSiagf at call time, so CheckBox1
     ''' changes the host used by the next login and query.
     ''' </summary>
-    Dim RutaSiagf As String = "https://siagf.paperless.cl"
+    Dim RutaSiagf As String = My.Settings.RutaSiagf
     Dim RutaSiagfLogin As String = RutaSiagf & "/siagf/ea/inicio.jsp"
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -1201,11 +1201,11 @@ Public Class Form1
     ''' </summary>
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         If CheckBox1.Checked Then
-            RutaSiagf = "https://siagf.paperless.cl"
+            RutaSiagf = My.Settings.RutaSiagf
             RutaSiagfLogin = RutaSiagf & "/siagf/ea/inicio.jsp"
         Else
-            RutaSiagf = "https://siagfqa.paperless.cl"
-            RutaSiagfLogin = "https://siagfqa.paperless.cl/siagf/ea/inicio.jsp"
+            RutaSiagf = My.Settings.RutaSiagfQA
+            RutaSiagfLogin = RutaSiagf & "/siagf/ea/inicio.jsp"
         End If
         TextBox4.Text = RutaSiagf
     End Sub
