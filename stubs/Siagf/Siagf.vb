@@ -94,7 +94,7 @@ Module Siagf
                         Return
                     End If
                 Next
-                respuesta.Redirect("/siagf/index.jsp?messError=" & Uri.EscapeDataString("El nombre de usuario y/o la clave ingresada no es correcta"))
+                respuesta.Redirect("/siagf/index.jsp?messError=" & Uri.EscapeUriString("El nombre de usuario y/o la clave ingresada no es correcta"))
             Case "/siagf/ea/inicio.jsp"
                 If Not conectado Then
                     respuesta.Redirect("/siagf/index.jsp")
