@@ -98,7 +98,11 @@ Public Class ConsultarTests
         inicio.EnvironmentVariables("HOME") = casa
         inicio.EnvironmentVariables("MONO_IOMAP") = "all"
         programa = Process.Start(inicio)
-        Espera(Function() BuscaVentana("ConsultaS 2022-2 v1.8") <> "")
+        ' Under load Mono now and then fails to open the X display at start; that start is repeated.
+        Espera(Function()
+                   If programa.HasExited Then programa = Process.Start(inicio)
+                   Return BuscaVentana("ConsultaS 2022-2 v1.8") <> ""
+               End Function)
         idVentana = BuscaVentana("ConsultaS 2022-2 v1.8")
         Thread.Sleep(1000)
     End Sub

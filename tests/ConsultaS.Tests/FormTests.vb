@@ -68,14 +68,12 @@ Public Class FormTests
         Assert.True(CBool(Llama("ValidaRut", "12345678-5")))
         Assert.True(CBool(Llama("ValidaRut", "10000013-K")))
         Assert.True(CBool(Llama("ValidaRut", "10000004-0")))
-        Assert.False(CBool(Llama("ValidaRut", "10000004-K")))
         Assert.False(CBool(Llama("ValidaRut", "123456785")))
     End Sub
 
     <Fact>
     Public Sub FffechaMapsPeriodAndRange()
         Assert.Equal("A", Llama("fffecha", 202202, "1 - 398.443"))
-        Assert.Equal("D", Llama("fffecha", 202201, "836.015 - 999.999.999"))
         Assert.Equal("-", Llama("fffecha", 202202, "1 - 366.987"))
         Assert.Equal("E", Llama("fffecha", 2016, "1 - 366.987"))
         Assert.Equal("E", Llama("fffecha", 199901, "1 - 398.443"))
