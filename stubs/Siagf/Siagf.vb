@@ -11,6 +11,7 @@ Module Siagf
     Private ReadOnly usuarios As New List(Of String())
     Private ReadOnly causantes As New Dictionary(Of String, StringBuilder)
     Private ReadOnly sesiones As New HashSet(Of String)
+    Private ReadOnly conSesion As String() = {"/siagf/ea/inicio.jsp", "/siagf/parte4_1/consulta/consultaCausante.jsp", "/siagf/parte4_1/consulta/procConsultaCausante.jsp"}
 
     Sub Main(ByVal args As String())
         Dim ultimo As StringBuilder = Nothing
@@ -75,6 +76,11 @@ Module Siagf
         Dim sesion As Cookie = pedido.Cookies("JSESSIONID")
         Dim conectado As Boolean = sesion IsNot Nothing AndAlso sesiones.Contains(sesion.Value)
         Console.WriteLine(pedido.HttpMethod & " " & pedido.Url.PathAndQuery)
+        ' Without a session these pages give the login page, which lacks their fields.
+        If Not conectado AndAlso conSesion.Contains(pedido.Url.AbsolutePath) Then
+            respuesta.Redirect("/siagf/index.jsp")
+            Return
+        End If
 
         Select Case pedido.Url.AbsolutePath
             Case "/siagf/", "/siagf/index.jsp"
@@ -96,24 +102,12 @@ Module Siagf
                 Next
                 respuesta.Redirect("/siagf/index.jsp?messError=" & Uri.EscapeUriString("El nombre de usuario y/o la clave ingresada no es correcta"))
             Case "/siagf/ea/inicio.jsp"
-                If Not conectado Then
-                    respuesta.Redirect("/siagf/index.jsp")
-                    Return
-                End If
                 Pagina(respuesta, "<p>Bienvenido</p>")
             Case "/siagf/parte4_1/consulta/consultaCausante.jsp"
-                If Not conectado Then
-                    respuesta.Redirect("/siagf/index.jsp")
-                    Return
-                End If
                 Pagina(respuesta, "<form method=""post"" action=""procConsultaCausante.jsp"">" &
                        "<input type=""text"" name=""txtRut"" id=""txtRut"">" &
                        "<input type=""submit"" name=""busq"" id=""busq"" value=""Buscar""></form>")
             Case "/siagf/parte4_1/consulta/procConsultaCausante.jsp"
-                If Not conectado Then
-                    respuesta.Redirect("/siagf/index.jsp")
-                    Return
-                End If
                 Dim rut As String = formulario("txtRut")
                 If rut Is Nothing OrElse Not causantes.ContainsKey(rut) Then
                     Pagina(respuesta, "<p>El causante " & HttpUtility.HtmlEncode(rut) & " no existe.</p>")
