@@ -98,11 +98,7 @@ Public Class ConsultarTests
         inicio.EnvironmentVariables("HOME") = casa
         inicio.EnvironmentVariables("MONO_IOMAP") = "all"
         programa = Process.Start(inicio)
-        ' Under load Mono now and then fails to open the X display at start; that start is repeated.
-        Espera(Function()
-                   If programa.HasExited Then programa = Process.Start(inicio)
-                   Return BuscaVentana("ConsultaS 2022-2 v1.8") <> ""
-               End Function)
+        Espera(Function() BuscaVentana("ConsultaS 2022-2 v1.8") <> "")
         idVentana = BuscaVentana("ConsultaS 2022-2 v1.8")
         Thread.Sleep(1000)
     End Sub
@@ -118,6 +114,14 @@ Public Class ConsultarTests
         Thread.Sleep(300)
     End Sub
 
+    ''' <summary>Waits for a window and gives it the keyboard, as a click on it would; Xvfb runs no window manager to do it.</summary>
+    Private Shared Sub Enfoca(ByVal nombre As String)
+        Espera(Function() BuscaVentana(nombre) <> "")
+        Thread.Sleep(500)
+        Ejecuta("xdotool", "windowfocus " & BuscaVentana(nombre))
+        Thread.Sleep(300)
+    End Sub
+
     Private Shared Sub Escribe(ByVal texto As String)
         Ejecuta("xdotool", "type --delay 30 " & texto)
     End Sub
@@ -125,8 +129,7 @@ Public Class ConsultarTests
     ''' <summary>Cargar archivo, ruts.txt in the dialog (which opens on the desktop), then the three boxes and Consultar.</summary>
     Private Sub Consulta(ByVal clave As String, ByVal produccion As Boolean)
         Clic(63, 296)
-        Espera(Function() BuscaVentana("^Open$") <> "")
-        Thread.Sleep(500)
+        Enfoca("^Open$")
         Escribe("ruts.txt")
         Ejecuta("xdotool", "key Return")
         Thread.Sleep(800)
@@ -142,8 +145,7 @@ Public Class ConsultarTests
 
     ''' <summary>Waits for the closing message, answers it and waits for the program to end.</summary>
     Private Sub Cierra()
-        Espera(Function() BuscaVentana("^ConsultaS$") <> "")
-        Thread.Sleep(500)
+        Enfoca("^ConsultaS$")
         Ejecuta("xdotool", "key Return")
         Espera(Function() programa.HasExited)
     End Sub
