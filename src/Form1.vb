@@ -142,8 +142,14 @@ Public Class Form1
                                 Application.DoEvents()
                                 ' Clicking busq only starts a navigation. This loop waits for the
                                 ' exact result address, then the next loop waits for that page to
-                                ' finish loading. Any other landing page keeps this loop running.
+                                ' finish loading. Any other page that finishes loading, such as the
+                                ' login page once the session has expired, throws, and the Catch
+                                ' logs in again.
                                 While siagfUrl <> WebBrowser1.Url.ToString
+                                    If WebBrowser1.ReadyState = WebBrowserReadyState.Complete And WebBrowser1.Url.ToString <> siagfUrl And
+                                        WebBrowser1.Url.ToString <> RutaSiagf & "/siagf/parte4_1/consulta/consultaCausante.jsp" Then
+                                        Throw New Exception(WebBrowser1.Url.ToString)
+                                    End If
                                     Application.DoEvents()
                                 End While
                                 While WebBrowser1.ReadyState <> WebBrowserReadyState.Complete
@@ -164,7 +170,13 @@ Public Class Form1
                                 ' throws when the table marker is missing.
                                 texto = limpiat(WebBrowser1.DocumentText)
                             Catch ex As Exception
-                                conecta(acceso)
+                                ' A failed login ends the run after this rut, as closing the
+                                ' window does.
+                                If conecta(acceso) Then
+                                    MsgBox("Sin acceso al Siagf.")
+                                    estado = True
+                                    i = 10000000
+                                End If
                             End Try
                         End While
                         'verificara el tramo y su fecha.
@@ -271,10 +283,10 @@ Public Class Form1
                 sWrite.Close()
                 sFile.Close()
                 MsgBox("En la ubicación " & archivo & "Se ha generado un archivo de TEXTO separado por ; con los resultados de la búsqueda.")
+                End
             End If
 
         End If
-        End
     End Sub
     ''' <summary>
     ''' Logs in from the site root with entity, user and password taken from acceso(0) to acceso(2).
@@ -337,11 +349,11 @@ Public Class Form1
 
     ''' <summary>
     ''' Returns True only when the input is a body, a hyphen and the matching check digit. Nothing
-    ''' returns False.
+    ''' and an empty string, such as a line of spaces after limpia, return False.
     ''' </summary>
     Private Function ValidaRut(ByVal rutc As String) As String
         Dim validacion As Boolean
-        If rutc Is Nothing Then
+        If String.IsNullOrEmpty(rutc) Then
             validacion = False
         Else
             'realiza la validacion
@@ -396,8 +408,9 @@ Public Class Form1
 
             ' The rebuilt value is eight padded digits, "-" and the check digit. Keeping only the
             ' last rutlargo characters drops the padding so it can equal the input: "00000001-9"
-            ' is cut to "1-9". Input without a hyphen, such as "123456785", never matches.
-            texto = texto.Substring(texto.Length - rutlargo, rutlargo)
+            ' is cut to "1-9". Input without a hyphen, such as "123456785", or longer than the rebuilt
+            ' value never matches.
+            texto = Strings.Right(texto, rutlargo)
 
             If texto = rutc Then
                 validacion = True
@@ -443,11 +456,10 @@ Public Class Form1
 
     ''' <summary>
     ''' A leading "(" drops the first four characters, then the first half is kept, rounding down:
-    ''' "AB12AB12" becomes "AB12". An empty cell throws at the first Substring, which ends parsing
-    ''' for that rut.
+    ''' "AB12AB12" becomes "AB12". An empty cell stays empty.
     ''' </summary>
     Private Function mitad(ByVal campo As String)
-        If campo.Substring(0, 1) = "(" Then
+        If Mid(campo, 1, 1) = "(" Then
             campo = campo.Substring(4)
         End If
         campo = campo.Substring(0, Math.Floor(campo.Length / 2))
@@ -967,7 +979,7 @@ Public Class Form1
                         tramo = "B"
                     Case "423.005 - 659.743"
                         tramo = "C"
-                    Case "659.754 - 999.999.999"
+                    Case "659.744 - 999.999.999"
                         tramo = "D"
                     Case "0 - 0"
                         tramo = "E"
@@ -980,7 +992,7 @@ Public Class Form1
                         tramo = "B"
                     Case "423.005 - 659.743"
                         tramo = "C"
-                    Case "659.754 - 999.999.999"
+                    Case "659.744 - 999.999.999"
                         tramo = "D"
                     Case "0 - 0"
                         tramo = "E"

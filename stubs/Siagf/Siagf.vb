@@ -1,6 +1,8 @@
 ' Stand-in for the SIAGF site, so that Form1 can log in and query ruts on this machine. It serves
 ' on 127.0.0.1 at the port given on its command line, from the users and beneficiaries in
-' siagf.txt beside it, the pages that Form1 reads: login, query form and result.
+' siagf.txt beside it, the pages that Form1 reads: login, query form and result. A second argument
+' gives the seconds a session lasts from its login, as the site's sessions expire; without it they
+' never end.
 Imports System.Collections.Generic
 Imports System.IO
 Imports System.Net
@@ -10,11 +12,13 @@ Imports System.Web
 Module Siagf
     Private ReadOnly usuarios As New List(Of String())
     Private ReadOnly causantes As New Dictionary(Of String, StringBuilder)
-    Private ReadOnly sesiones As New HashSet(Of String)
+    Private ReadOnly sesiones As New Dictionary(Of String, DateTime)
+    Private duracion As TimeSpan = TimeSpan.MaxValue
     Private ReadOnly conSesion As String() = {"/siagf/ea/inicio.jsp", "/siagf/parte4_1/consulta/consultaCausante.jsp", "/siagf/parte4_1/consulta/procConsultaCausante.jsp"}
 
     Sub Main(ByVal args As String())
         Dim ultimo As StringBuilder = Nothing
+        If args.Length > 1 Then duracion = TimeSpan.FromSeconds(args(1))
         For Each linea As String In File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "siagf.txt"))
             Dim campos As String() = linea.Split(ControlChars.Tab)
             Select Case campos(0)
@@ -74,9 +78,9 @@ Module Siagf
             End Using
         End If
         Dim sesion As Cookie = pedido.Cookies("JSESSIONID")
-        Dim conectado As Boolean = sesion IsNot Nothing AndAlso sesiones.Contains(sesion.Value)
+        Dim conectado As Boolean = sesion IsNot Nothing AndAlso sesiones.ContainsKey(sesion.Value) AndAlso DateTime.Now - sesiones(sesion.Value) < duracion
         Console.WriteLine(pedido.HttpMethod & " " & pedido.Url.PathAndQuery)
-        ' Without a session these pages give the login page, which lacks their fields.
+        ' Without a live session these pages give the login page, which lacks their fields.
         If Not conectado AndAlso conSesion.Contains(pedido.Url.AbsolutePath) Then
             respuesta.Redirect("/siagf/index.jsp")
             Return
@@ -94,7 +98,7 @@ Module Siagf
                 For Each usuario As String() In usuarios
                     If usuario(1) = formulario("txtEaCode") AndAlso usuario(2) = formulario("txtLogin") AndAlso usuario(3) = formulario("txtPass") Then
                         Dim nueva As String = Guid.NewGuid().ToString("N")
-                        sesiones.Add(nueva)
+                        sesiones.Add(nueva, DateTime.Now)
                         respuesta.AppendHeader("Set-Cookie", "JSESSIONID=" & nueva & "; Path=/siagf")
                         respuesta.Redirect("/siagf/ea/inicio.jsp")
                         Return

@@ -18,14 +18,19 @@ Public Class ConsultarTests
     Private ReadOnly casa As String = Path.Combine(Path.GetTempPath(), "consultas-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly escritorio As String = Path.Combine(casa, "Desktop")
     Private ReadOnly pedidos As New List(Of String)
-    Private ReadOnly siagf As Process
+    Private siagf As Process
     Private ReadOnly puerto As Integer = PuertoLibre()
     Private programa As Process
     Private idVentana As String
 
     Public Sub New()
         Directory.CreateDirectory(escritorio)
-        siagf = Inicia("mono", "Siagf.exe " & puerto, carpeta)
+        Sirve(puerto)
+    End Sub
+
+    ''' <summary>Starts the SIAGF stand-in on this port, with any further arguments, and waits for its login page.</summary>
+    Private Sub Sirve(ByVal puertoSiagf As Integer, Optional ByVal argumentos As String = "")
+        siagf = Inicia("mono", "Siagf.exe " & puertoSiagf & argumentos, carpeta)
         AddHandler siagf.OutputDataReceived, Sub(s, e)
                                                  SyncLock pedidos
                                                      If e.Data IsNot Nothing Then pedidos.Add(e.Data)
@@ -34,7 +39,7 @@ Public Class ConsultarTests
         siagf.BeginOutputReadLine()
         Espera(Function()
                    Try
-                       Return New WebClient().DownloadString("http://127.0.0.1:" & puerto & "/siagf/").Contains("txtEaCode")
+                       Return New WebClient().DownloadString("http://127.0.0.1:" & puertoSiagf & "/siagf/").Contains("txtEaCode")
                    Catch
                        Return False
                    End Try
@@ -152,26 +157,40 @@ Public Class ConsultarTests
 
     <Fact>
     Public Sub ConsultarWritesOneLinePerPeriodRow()
-        Abre("http://127.0.0.1:" & puerto, "http://127.0.0.1:1", "12.345.678-5", "12345678-6", "11111111-1")
+        Abre("http://127.0.0.1:" & puerto, "http://127.0.0.1:1", "12.345.678-5", "   ", "12345678-6", "11111111-1")
         Consulta("clave1", True)
         Cierra()
         Dim lineas As String() = File.ReadAllLines(Path.Combine(escritorio, "ConsultaS0.txt"))
-        Assert.Equal(8, lineas.Length)
+        Assert.Equal(9, lineas.Length)
         Assert.StartsWith("Rut Causante" & vbTab & "Rut Beneficiario", lineas(0))
         Assert.Equal(String.Join(vbTab, "12345678-5", "21234567-0", "Jose Muñoz Soto", "01/03/2022", "01/02/2022", "31/12/2022", "Caja Los Andes",
                                  "Asignacion Familiar", "Hijo", "76543210-3", "Comercial Sur Ltda.", "Vigente", "202202", "1 - 398.443", "15597", "A"), lineas(1))
         Assert.EndsWith(vbTab & "202201" & vbTab & "366.988 - 536.023" & vbTab & "9571" & vbTab & "B", lineas(2))
         Assert.StartsWith("12345678-5" & vbTab & "22345678-1" & vbTab & "Maria Muñoz Soto", lineas(4))
         Assert.EndsWith(vbTab & "2015" & vbTab & "1 - 252.882" & vbTab & "7744" & vbTab & "A", lineas(5))
-        Assert.Equal("12345678-6" & vbTab & "Rut incorrecto.", lineas(6))
-        Assert.Equal("11111111-1" & vbTab & "Causante no existe", lineas(7))
+        Assert.Equal(vbTab & "Rut incorrecto.", lineas(6))
+        Assert.Equal("12345678-6" & vbTab & "Rut incorrecto.", lineas(7))
+        Assert.Equal("11111111-1" & vbTab & "Causante no existe", lineas(8))
+    End Sub
+
+    ''' <summary>Sessions last one second, so some searches land on the login page; those ruts are queried again after a new login.</summary>
+    <Fact>
+    Public Sub ExpiredSessionLogsInAgain()
+        siagf.Kill()
+        Dim breve As Integer = PuertoLibre()
+        Sirve(breve, " 1")
+        Abre("http://127.0.0.1:" & breve, "http://127.0.0.1:1", Enumerable.Repeat("12345678-5", 100).ToArray())
+        Consulta("clave1", True)
+        Cierra()
+        Assert.Equal(501, File.ReadAllLines(Path.Combine(escritorio, "ConsultaS0.txt")).Length)
     End Sub
 
     <Fact>
     Public Sub WrongPasswordWritesNoFile()
         Abre("http://127.0.0.1:" & puerto, "http://127.0.0.1:1", "12345678-5")
         Consulta("mala", True)
-        Cierra()
+        Enfoca("^ConsultaS$")
+        Ejecuta("xdotool", "key Return")
         Assert.Contains(pedidos, Function(p) p.Contains("messError=El%20nombre%20de%20usuario%20y/o"))
         Assert.Equal(0, Consultas())
         Assert.False(File.Exists(Path.Combine(escritorio, "ConsultaS0.txt")))
