@@ -351,7 +351,7 @@ Public Class Form1
     ''' Returns True only when the input is a body, a hyphen and the matching check digit. Nothing
     ''' and an empty string, such as a line of spaces after limpia, return False.
     ''' </summary>
-    Private Function ValidaRut(ByVal rutc As String) As String
+    Private Function ValidaRut(ByVal rutc As String) As Boolean
         Dim validacion As Boolean
         If String.IsNullOrEmpty(rutc) Then
             validacion = False
