@@ -295,8 +295,7 @@ Public Class Form1
     ''' </summary>
     Private Function conecta(ByVal acceso As Array)
         Dim rutaError As String = RutaSiagf & "/siagf/index.jsp?messError=El nombre de usuario y/o la clave ingresada no es correcta"
-        Dim ruta As String = RutaSiagf & "/siagf/ea/inicio.jsp"
-        Dim validateObjects As Boolean = False
+        Dim sinAcceso As Boolean = False
         WebBrowser1.Navigate(RutaSiagf & "/siagf/")
         Try
             While WebBrowser1.ReadyState <> WebBrowserReadyState.Complete
@@ -308,18 +307,18 @@ Public Class Form1
             WebBrowser1.Document.All.Item("imageField").InvokeMember("click")
             ' Only the exact post-login address or the exact error address ends this wait; any
             ' other address keeps the loop running.
-            While ruta <> WebBrowser1.Url.ToString
+            While RutaSiagfLogin <> WebBrowser1.Url.ToString
                 If rutaError = WebBrowser1.Url.ToString Then
-                    validateObjects = True
+                    sinAcceso = True
                     Exit While
                 End If
                 Application.DoEvents()
             End While
         Catch ex As Exception
-            validateObjects = True
+            sinAcceso = True
         End Try
 
-        Return validateObjects
+        Return sinAcceso
     End Function
 
     ' entrega el nombre del archivo de salida.
