@@ -51,8 +51,8 @@ Public Class Form1
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim ok As Boolean = True
         Dim cantidadrut As Integer
-        Dim tramo As Integer
-        Dim letratramo As String
+        Dim periodo As Integer
+        Dim tramo As String
         ' Requires at least 5 characters of entity, 5 of user and 2 of password, and the entity
         ' must be exactly "10106". Or evaluates every test, and any failure only clears ok.
         If TextBox1.Text.Length < 5 Or TextBox2.Text.Length < 5 Or TextBox3.Text.Length < 2 Or TextBox1.Text <> "10106" Then
@@ -97,15 +97,15 @@ Public Class Form1
                 ' Output never overwrites an existing file: gArchivo picks the first unused
                 ' ConsultaS<n>.txt on the desktop.
                 Dim archivo As String = gArchivo()
-                Dim archivonoX As String = "no existe."
+                Dim noExiste As String = "no existe."
                 ' Each data cell of the result table carries this class name. Skipping 45
                 ' characters from the start of a match lands on the cell's text, which runs until
                 ' the next "</td>".
-                Dim nouno As String = "tbColorLinCeldaFdoBlca" 'se repetira para el codigo, el estado y el tramo
-                Dim nouno3 As String = "</td>"
+                Dim marcaCelda As String = "tbColorLinCeldaFdoBlca" 'se repetira para el codigo, el estado y el tramo
+                Dim finCelda As String = "</td>"
                 ' Period rows are recognised by this width value instead. Skipping 5 from its
                 ' start passes the three marker characters and the two that follow them.
-                Dim nouno4 As String = "17%"
+                Dim marcaPeriodo As String = "17%"
                 Dim indice As Integer = 0
                 ' The file is read a second time, line by line; cantidadrut decides how many lines
                 ' are taken.
@@ -160,7 +160,7 @@ Public Class Form1
                                 ' The not-found text must appear after position 0. The line
                                 ' written holds the rut and a message in place of the twelve
                                 ' cells, and ok = False skips parsing.
-                                If WebBrowser1.Document.Body.InnerHtml.IndexOf(archivonoX) > 0 Then
+                                If WebBrowser1.Document.Body.InnerHtml.IndexOf(noExiste) > 0 Then
                                     linea = rut & vbTab & "Causante no existe"
                                     ok = False
                                     sWrite.WriteLine(linea)
@@ -184,63 +184,60 @@ Public Class Form1
                             Try
                                 linea = ""
                                 'entrega el nombre, fecha nacimiento, el rut beneficiario.
-                                Dim uno As Integer = 1
+                                Dim celda As Integer = 1
                                 ' Cells 1 and 14 of each group of fourteen are skipped. Cells 2 to
                                 ' 13 give the twelve beneficiary columns, and cells 2, 3, 9, 10
                                 ' and 13 go through mitad.
                                 Do
-                                    indice = texto.IndexOf(nouno, indice) + 45
-                                    ' indice2 is a length, not a position: the distance from the
-                                    ' start of the cell text to its closing tag.
-                                    Dim indice2 As Integer = texto.IndexOf(nouno3, indice) - indice
-                                    If uno > 1 And uno < 14 Then
-                                        If uno = 2 Or uno = 3 Or uno = 9 Or uno = 10 Or uno = 13 Then
-                                            linea = linea & mitad(texto.Substring(indice, indice2)) & vbTab
+                                    indice = texto.IndexOf(marcaCelda, indice) + 45
+                                    ' The length of the cell text, up to its closing tag.
+                                    Dim largo As Integer = texto.IndexOf(finCelda, indice) - indice
+                                    If celda > 1 And celda < 14 Then
+                                        If celda = 2 Or celda = 3 Or celda = 9 Or celda = 10 Or celda = 13 Then
+                                            linea = linea & mitad(texto.Substring(indice, largo)) & vbTab
                                         Else
-                                            linea = linea & texto.Substring(indice, indice2) & vbTab
+                                            linea = linea & texto.Substring(indice, largo) & vbTab
                                         End If
                                     End If
-                                    uno = uno + 1
-                                Loop Until uno > 14
+                                    celda = celda + 1
+                                Loop Until celda > 14
                                 'Lee la fecha
-                                Dim dos As Integer = 0
-                                Dim ultimolinea As Boolean = True
+                                Dim celdaPeriodo As Integer = 0
+                                Dim sinPeriodos As Boolean = True
                                 ' And binds tighter than Or, so this reads as: a period cell comes
                                 ' before the next marker cell, or no marker cell remains but a
                                 ' period cell does.
-                                While texto.IndexOf(nouno, indice) > texto.IndexOf(nouno4, indice) And texto.IndexOf(nouno4, indice) > 0 Or
-                                    texto.IndexOf(nouno, indice) = -1 And texto.IndexOf(nouno4, indice) > 0
+                                While texto.IndexOf(marcaCelda, indice) > texto.IndexOf(marcaPeriodo, indice) And texto.IndexOf(marcaPeriodo, indice) > 0 Or
+                                    texto.IndexOf(marcaCelda, indice) = -1 And texto.IndexOf(marcaPeriodo, indice) > 0
                                     ' Every period row has three such cells in order: period,
-                                    ' range text and amount. dos counts them and resets after the
-                                    ' third.
-                                    dos = dos + 1
-                                    indice = texto.IndexOf(nouno4, indice) + 5
-                                    Dim indice3 As Integer = texto.IndexOf(nouno3, indice) - indice
-                                    texto2 = texto2 & texto.Substring(indice, indice3) & vbTab
-                                    If dos = 1 Then
+                                    ' range text and amount. celdaPeriodo counts them and resets after
+                                    ' the third.
+                                    celdaPeriodo = celdaPeriodo + 1
+                                    indice = texto.IndexOf(marcaPeriodo, indice) + 5
+                                    Dim largoPeriodo As Integer = texto.IndexOf(finCelda, indice) - indice
+                                    texto2 = texto2 & texto.Substring(indice, largoPeriodo) & vbTab
+                                    If celdaPeriodo = 1 Then
                                         ' The period cell is converted to Integer here;
                                         ' non-numeric text throws and ends parsing for this rut.
-                                        tramo = texto.Substring(indice, indice3)
+                                        periodo = texto.Substring(indice, largoPeriodo)
                                     End If
-                                    If dos = 2 Then
-                                        letratramo = texto.Substring(indice, indice3)
+                                    If celdaPeriodo = 2 Then
+                                        tramo = texto.Substring(indice, largoPeriodo)
                                     End If
-                                    If dos >= 3 Then
-                                        dos = 0
-                                        Dim monto As Integer = texto.Substring(indice, indice3)
+                                    If celdaPeriodo >= 3 Then
+                                        celdaPeriodo = 0
+                                        Dim monto As Integer = texto.Substring(indice, largoPeriodo)
                                         ' Each full row repeats the beneficiary's twelve columns.
-                                        ' tramo holds the period and letratramo the range text,
-                                        ' which is the order fffecha expects.
-                                        texto2 = linea & texto2 & fffecha(tramo, letratramo)
+                                        texto2 = linea & texto2 & fffecha(periodo, tramo)
                                         sWrite.WriteLine(texto2)
                                         sWrite.Flush()
-                                        ultimolinea = False
+                                        sinPeriodos = False
                                         texto2 = ""
                                     End If
                                     ' With no marker cell left, this is the holder's last
                                     ' beneficiary. The While still drains any remaining period
                                     ' cells through its second condition.
-                                    If texto.IndexOf(nouno, indice) = -1 Then
+                                    If texto.IndexOf(marcaCelda, indice) = -1 Then
                                         ok = False
                                     End If
 
@@ -248,12 +245,12 @@ Public Class Form1
                                 ' A beneficiary with no complete period row is still written once,
                                 ' with only its twelve columns. Any partial row collected for it
                                 ' is discarded.
-                                If ultimolinea Then
+                                If sinPeriodos Then
                                     texto2 = ""
                                     sWrite.WriteLine(linea)
                                     sWrite.Flush()
                                 End If
-                                If texto.IndexOf(nouno, indice) = -1 And texto.IndexOf(nouno4, indice) = -1 Then
+                                If texto.IndexOf(marcaCelda, indice) = -1 And texto.IndexOf(marcaPeriodo, indice) = -1 Then
                                     ok = False
                                 End If
 
