@@ -320,16 +320,14 @@ Public Class Form1
 
     ' entrega el nombre del archivo de salida.
     Private Function gArchivo()
-        Dim nombre As String
         Dim i As Integer = 0
-        ' Tries ConsultaS0.txt, ConsultaS1.txt and so on until a name is free. The local nombre
-        ' and i hide the fields of the same names.
+        ' Tries ConsultaS0.txt, ConsultaS1.txt and so on until a name is free. The local i hides
+        ' the field of the same name.
         While My.Computer.FileSystem.FileExists(My.Computer.FileSystem.SpecialDirectories.Desktop + "\ConsultaS" & i & ".txt")
             i = i + 1
         End While
-        nombre = My.Computer.FileSystem.SpecialDirectories.Desktop + "\ConsultaS" & i & ".txt"
 
-        Return nombre
+        Return My.Computer.FileSystem.SpecialDirectories.Desktop + "\ConsultaS" & i & ".txt"
     End Function
 
     ''' <summary>
