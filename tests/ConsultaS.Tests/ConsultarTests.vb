@@ -8,8 +8,9 @@ Imports System.Threading
 Imports Xunit
 
 ''' <summary>
-''' Jobs 2, 3 and 6 as a user runs them: ConsultaS as its own process under the X display, driven
-''' with xdotool, against the SIAGF stand-in (stubs/Siagf) on a free port.
+''' Loading a file, querying its ruts and stopping a run, as a user does them: ConsultaS as its own
+''' process under the X display, driven with xdotool, against the SIAGF stand-in (stubs/Siagf) on a
+''' free port.
 ''' </summary>
 Public Class ConsultarTests
     Implements IDisposable

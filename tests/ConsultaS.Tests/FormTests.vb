@@ -4,7 +4,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Jobs 1, 4, 5 and 6 before a run, on Form1 as My.Application creates it, and Form1's rules.</summary>
+''' <summary>The start, help, the host choice and closing before a run, on Form1 as My.Application creates it, and Form1's rules.</summary>
 Public Class FormTests
     Private Shared Function Principal() As Form
         Dim tipo As Type = GetType(ConsultaS.Form1).Assembly.GetType("ConsultaS.My.MyApplication")
