@@ -89,7 +89,7 @@ Public Class Form1
                 ProgressBar1.Maximum = cantidadrut
                 ProgressBar1.Minimum = 0
                 Dim texto As String = ""
-                Dim texto2 As String = ""
+                Dim filaPeriodo As String = ""
                 Dim salida As String = ""
                 Dim salida2 As String = ""
                 Dim rut As String
@@ -215,7 +215,7 @@ Public Class Form1
                                     celdaPeriodo = celdaPeriodo + 1
                                     indice = texto.IndexOf(marcaPeriodo, indice) + 5
                                     Dim largoPeriodo As Integer = texto.IndexOf(finCelda, indice) - indice
-                                    texto2 = texto2 & texto.Substring(indice, largoPeriodo) & vbTab
+                                    filaPeriodo = filaPeriodo & texto.Substring(indice, largoPeriodo) & vbTab
                                     If celdaPeriodo = 1 Then
                                         ' The period cell is converted to Integer here;
                                         ' non-numeric text throws and ends parsing for this rut.
@@ -228,11 +228,11 @@ Public Class Form1
                                         celdaPeriodo = 0
                                         Dim monto As Integer = texto.Substring(indice, largoPeriodo)
                                         ' Each full row repeats the beneficiary's twelve columns.
-                                        texto2 = linea & texto2 & fffecha(periodo, tramo)
-                                        sWrite.WriteLine(texto2)
+                                        filaPeriodo = linea & filaPeriodo & fffecha(periodo, tramo)
+                                        sWrite.WriteLine(filaPeriodo)
                                         sWrite.Flush()
                                         sinPeriodos = False
-                                        texto2 = ""
+                                        filaPeriodo = ""
                                     End If
                                     ' With no marker cell left, this is the holder's last
                                     ' beneficiary. The While still drains any remaining period
@@ -246,7 +246,7 @@ Public Class Form1
                                 ' with only its twelve columns. Any partial row collected for it
                                 ' is discarded.
                                 If sinPeriodos Then
-                                    texto2 = ""
+                                    filaPeriodo = ""
                                     sWrite.WriteLine(linea)
                                     sWrite.Flush()
                                 End If
